@@ -224,7 +224,7 @@ Friend Class SummaryReport
         _pageHtml.Append(END_ROW_HTML)
 
         _pageHtml.Append(START_ROW_HTML)
-        _pageHtml.Append("<A href=""Roles.html"">Roles</A>")
+        _pageHtml.Append("<A href=""roles.html"">Roles</A>")
         _pageHtml.Append(START_COLUMN_HTML)
         _pageHtml.Append(_database.Roles.Count)
         _pageHtml.Append(END_ROW_HTML)
