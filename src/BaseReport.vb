@@ -143,9 +143,9 @@ Friend MustInherit Class BaseReport
         For Each sql In sqlCode
             ' Encoding keeps <, > and & in the SQL from being read as markup inside PRE.
             _pageHtml.Append(HttpUtility.HtmlEncode(sql))
-            ' Batches lacking a line break get one so consecutive statements don't run
+            ' Batches not ending in a line break get one so consecutive statements don't run
             ' together.
-            If sql.IndexOf(ControlChars.CrLf) = -1 Then
+            If Not sql.EndsWith(ControlChars.CrLf) Then
                 _pageHtml.Append(ControlChars.CrLf)
             End If
         Next
