@@ -6,7 +6,6 @@
 ' It holds only the members the program calls.
 Imports System.Collections.Specialized
 Imports System.Globalization
-Imports System.IO
 Imports System.Xml
 
 Namespace Microsoft.SqlServer.Management.Smo
