@@ -312,7 +312,7 @@ Friend Class SummaryReport
 #Region "Private methods - SummaryReport.TableSummaryReport"
         ''' <summary>
         ''' Writes one row, and the cells must line up one-for-one with the seven headers in
-        ''' CreatePropertiesBlock. The link is the URL-encoded schema, a dot and the table name.
+        ''' CreatePropertiesBlock. The link is the URL-encoded schema, a dot and the URL-encoded name.
         ''' Schema dbo and table Orders give dbo.Orders.html, and a schema "my schema" is
         ''' written as my+schema.
         ''' </summary>
@@ -321,7 +321,7 @@ Friend Class SummaryReport
             _pageHtml.Append("<A href=""")
             _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoTable.Schema))
             _pageHtml.Append(".")
-            _pageHtml.Append(smoTable.Name)
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoTable.Name))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoTable.Name)
             _pageHtml.Append("</A>")
@@ -443,7 +443,7 @@ Friend Class SummaryReport
             _pageHtml.Append("<A href=""")
             _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoView.Schema))
             _pageHtml.Append(".")
-            _pageHtml.Append(smoView.Name)
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoView.Name))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoView.Name)
             _pageHtml.Append("</A>")
@@ -586,12 +586,12 @@ Friend Class SummaryReport
 #Region "Private methods - SummaryReport.TriggerSummaryReport"
         ''' <summary>
         ''' Writes one row of the trigger page. The link uses the trigger name only, with no
-        ''' schema part and no URL encoding, so a trigger named trgAudit links to trgAudit.html.
+        ''' schema part, URL-encoded, so a trigger named trgAudit links to trgAudit.html.
         ''' </summary>
         Private Sub GenerateViewListHtml(ByVal smoTrigger As Trigger)
             _pageHtml.Append(START_ROW_HTML)
             _pageHtml.Append("<A href=""")
-            _pageHtml.Append(smoTrigger.Name)
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoTrigger.Name))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoTrigger.Name)
             _pageHtml.Append("</A>")
@@ -698,7 +698,7 @@ Friend Class SummaryReport
             _pageHtml.Append("<A href=""")
             _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoProcedure.Schema))
             _pageHtml.Append(".")
-            _pageHtml.Append(smoProcedure.Name)
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoProcedure.Name))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoProcedure.Name)
             _pageHtml.Append("</A>")
@@ -809,7 +809,7 @@ Friend Class SummaryReport
             _pageHtml.Append("<A href=""")
             _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoFunction.Schema))
             _pageHtml.Append(".")
-            _pageHtml.Append(smoFunction.Name)
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoFunction.Name))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoFunction.Name)
             _pageHtml.Append("</A>")
@@ -933,7 +933,7 @@ Friend Class SummaryReport
             _pageHtml.Append("<A href=""")
             _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoDatatype.Schema))
             _pageHtml.Append(".")
-            _pageHtml.Append(smoDatatype.Name)
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoDatatype.Name))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoDatatype.Name)
             _pageHtml.Append("</A>")
@@ -1038,7 +1038,7 @@ Friend Class SummaryReport
             _pageHtml.Append("<A href=""")
             _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoDefault.Schema))
             _pageHtml.Append(".")
-            _pageHtml.Append(smoDefault.Name)
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoDefault.Name))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoDefault.Name)
             _pageHtml.Append("</A>")
@@ -1121,7 +1121,7 @@ Friend Class SummaryReport
             _pageHtml.Append("<A href=""")
             _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoRule.Schema))
             _pageHtml.Append(".")
-            _pageHtml.Append(smoRule.Name)
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoRule.Name))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoRule.Name)
             _pageHtml.Append("</A>")

@@ -43,7 +43,7 @@ Public Class DatabaseReportTests
         Next
         Dim scripts As New Dictionary(Of String, String) From {
             {"dbo.Customers", "CREATE TABLE [dbo].[Customers]("}, {"dbo.Orders", "CREATE TABLE [dbo].[Orders]("},
-            {"dbo.AuditLog", "CREATE TABLE [dbo].[AuditLog]("}, {"dbo.vCustomerOrders", "CREATE VIEW [dbo].[vCustomerOrders]"},
+            {"dbo.Audit Log", "CREATE TABLE [dbo].[Audit Log]("}, {"dbo.vCustomerOrders", "CREATE VIEW [dbo].[vCustomerOrders]"},
             {"dbo.uspCustomerOrders", "CREATE PROCEDURE [dbo].[uspCustomerOrders]"}, {"dbo.fnOrderTotal", "CREATE FUNCTION [dbo].[fnOrderTotal]"},
             {"dbo.fnCustomerOrders", "CREATE FUNCTION [dbo].[fnCustomerOrders]"}, {"db_owner", "CREATE ROLE [db_owner]"},
             {"db_datareader", "CREATE ROLE [db_datareader]"}, {"SalesRole", "CREATE ROLE [SalesRole]"},
@@ -51,9 +51,9 @@ Public Class DatabaseReportTests
             {"dbo.rQuantity", "CREATE RULE [dbo].[rQuantity] AS"}, {"dbo.dfZero", "CREATE DEFAULT [dbo].[dfZero] AS"},
             {"dbo", "CREATE USER [dbo] FOR LOGIN [sa]"}, {"webuser", "CREATE USER [webuser] FOR LOGIN [webuser]"},
             {"reporter", "CREATE USER [reporter] FOR LOGIN [reporter]"},
-            {"trgOrdersAudit", "CREATE TRIGGER [dbo].[trgOrdersAudit]"}, {"trgCustomerOrdersInsert", "CREATE TRIGGER [dbo].[trgCustomerOrdersInsert]"}}
+            {"trgOrders Audit", "CREATE TRIGGER [dbo].[trgOrders Audit]"}, {"trgCustomerOrdersInsert", "CREATE TRIGGER [dbo].[trgCustomerOrdersInsert]"}}
         For Each objectPage As KeyValuePair(Of String, String) In scripts
-            Dim html As String = _docs.Page(objectPage.Key & ".html")
+            Dim html As String = _docs.Page(objectPage.Key.Replace(" ", "+") & ".html")
             Assert.Contains("&nbsp;" & objectPage.Key & "</DIV>", html)
             Assert.Contains("<PRE>" & objectPage.Value, html)
         Next
@@ -80,7 +80,7 @@ Public Class DatabaseReportTests
     Public Sub IdentityBlockNamesTheIdentityColumnOrSaysThereIsNone()
         Assert.Contains("<TR><TD>CustomerId</TD><TD>1</TD><TD>1</TD>", _docs.Page("dbo.Customers.html"))
         Assert.Contains("<TR><TD>OrderId</TD><TD>1000</TD><TD>1</TD>", _docs.Page("dbo.Orders.html"))
-        Assert.Contains("<P>No identity column exists</P>", _docs.Page("dbo.AuditLog.html"))
+        Assert.Contains("<P>No identity column exists</P>", _docs.Page("dbo.Audit+Log.html"))
     End Sub
 
     <Fact()> _
@@ -90,12 +90,12 @@ Public Class DatabaseReportTests
         Assert.Contains("<TR><TD>webuser" & NO_MARK & NO_MARK & NO_MARK & DENIED & NO_MARK & NO_MARK & "</TD></TR>", orders)
         Assert.Contains("<TR><TD>dbo.Orders" & NO_MARK & NO_MARK & NO_MARK & DENIED & NO_MARK & NO_MARK & "</TD></TR>", _docs.Page("webuser.html"))
         Assert.Contains("<TR><TD>dbo.uspCustomerOrders" & NO_MARK & NO_MARK & NO_MARK & NO_MARK & GRANTED & NO_MARK & "</TD></TR>", _docs.Page("SalesRole.html"))
-        Assert.Contains("<P>No direct permissions defined</P>", _docs.Page("dbo.AuditLog.html"))
+        Assert.Contains("<P>No direct permissions defined</P>", _docs.Page("dbo.Audit+Log.html"))
     End Sub
 
     <Fact()> _
     Public Sub EmptyIndexAndTriggerListsSayNoneExist()
-        Dim auditLog As String = _docs.Page("dbo.AuditLog.html")
+        Dim auditLog As String = _docs.Page("dbo.Audit+Log.html")
         Assert.Contains("<P>No indexes exist.</P>", auditLog)
         Assert.Contains("<P>No Triggers exists</P>", auditLog)
         Assert.Contains("<P>No indexes exist.</P>", _docs.Page("dbo.vCustomerOrders.html"))
@@ -107,8 +107,8 @@ Public Class DatabaseReportTests
     Public Sub MenuEntriesAreSorted()
         Dim menu As String = _docs.Page("menu.html")
         For Each group As String() In New String()() {
-                New String() {"dbo.AuditLog", "dbo.Customers", "dbo.Orders"},
-                New String() {"trgCustomerOrdersInsert", "trgOrdersAudit"},
+                New String() {"dbo.Audit Log", "dbo.Customers", "dbo.Orders"},
+                New String() {"trgCustomerOrdersInsert", "trgOrders Audit"},
                 New String() {"db_datareader", "db_owner", "SalesRole"}}
             For i As Integer = 1 To group.Length - 1
                 Assert.True(menu.IndexOf(">" & group(i - 1) & "</A>") < menu.IndexOf(">" & group(i) & "</A>"), group(i - 1) & " before " & group(i))
@@ -117,12 +117,14 @@ Public Class DatabaseReportTests
     End Sub
 
     <Fact()> _
-    Public Sub StyleSheetAndIconsAreWrittenAndOverviewLinksOpen()
+    Public Sub StyleSheetAndIconsAreWrittenAndOverviewAndListLinksOpen()
         For Each fileName As String In New String() {"style.css", "tables.gif", "column.gif", "index.gif", "identity.gif", "check-a.gif", "sproc.jpg", "key.gif", "constraint.jpg", "user.jpg", "plus.gif", "minus.gif", "openbook.gif", "closedbook.gif", "document.gif", "blank.gif", "denied.gif", "role.gif", "view.gif", "udf.gif", "udt.gif"}
             Assert.True(New FileInfo(Path.Combine(_docs.Folder, fileName)).Length > 0, fileName)
         Next
-        For Each link As Match In Regex.Matches(_docs.Page("doi.html"), "href=""([^"":]+)""")
-            Assert.True(File.Exists(Path.Combine(_docs.Folder, link.Groups(1).Value)), link.Groups(1).Value)
+        For Each listPage As String In New String() {"doi.html", "tables.html", "views.html", "triggers.html", "storedprocs.html", "udf.html", "datatypes.html", "defaults.html", "rules.html", "users.html", "roles.html"}
+            For Each link As Match In Regex.Matches(_docs.Page(listPage), "href=""([^"":]+)""")
+                Assert.True(File.Exists(Path.Combine(_docs.Folder, link.Groups(1).Value)), listPage & ": " & link.Groups(1).Value)
+            Next
         Next
     End Sub
 End Class
