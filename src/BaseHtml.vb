@@ -72,10 +72,13 @@ Friend MustInherit Class BaseHtml
         ' FileMode.Create replaces any earlier report of the same name.
         fs = New FileStream(filename, FileMode.Create)
         write = New StreamWriter(fs)
-        write.WriteLine(_pageHtml.ToString)
-        write.Flush()
-        write.Close()
-        fs.Close()
+        Try
+            write.WriteLine(_pageHtml.ToString)
+            write.Flush()
+        Finally
+            write.Close()
+            fs.Close()
+        End Try
     End Sub
 #End Region
 

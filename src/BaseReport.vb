@@ -66,7 +66,7 @@ Friend MustInherit Class BaseReport
             _pageHtml.Append("&nbsp;")
         End If
         _pageHtml.Append("</TD><TD class=""centered"">")
-        If smoIndex.IndexKeyType = IndexKeyType.DriUniqueKey Then
+        If smoIndex.IsUnique Then
             _pageHtml.Append("<IMG src=""check-a.gif"" alt=""Unique Index"" width=""8"" height=""9"" border=""0"" align=""absmiddle"" />")
         Else
             _pageHtml.Append("&nbsp;")

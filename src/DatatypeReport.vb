@@ -72,7 +72,7 @@ Friend Class DatatypeReport
     _pageHtml.Append(START_ROW_HTML)
     _pageHtml.Append("Rule")
     _pageHtml.Append(START_COLUMN_HTML)
-    _pageHtml.Append(_datatype.RuleSchema & "." & _datatype.Rule)
+    If _datatype.Rule <> "" Then _pageHtml.Append(_datatype.RuleSchema & "." & _datatype.Rule)
     _pageHtml.Append(END_ROW_HTML)
     _pageHtml.Append(START_ROW_HTML)
     _pageHtml.Append("Default")

@@ -77,7 +77,7 @@ Friend Class InformationReport
         _pageHtml.Append(END_ROW_HTML)
 
         _pageHtml.Append(START_ROW_HTML)
-        _pageHtml.Append("Size KB")
+        _pageHtml.Append("Size MB")
         _pageHtml.Append(START_COLUMN_HTML)
         _pageHtml.Append(_database.Size)
         _pageHtml.Append(END_ROW_HTML)

@@ -37,7 +37,7 @@ Friend Class PriviligeReport
     Private Const PRIVILIGES_ELEMENT As String = "<Priviliges/>"
     Private Const OBJECT_ELEMENT As String = "Object"
     Private Const OBJECT_NAME_ATTRIBUTE As String = "name"
-    Private Const OBJECT_XPATH As String = "/Priviliges/Object[@name = '"
+    Private Const OBJECT_XPATH As String = "/Priviliges/Object[@name = concat('"
     Private Const EXECUTE_IMAGE As String = "<IMG src=""check-a.gif"" alt=""Execute Allowed"" width=""8"" height=""9"" border=""0"" align=""absmiddle"" />"
     Private Const DENIED_IMAGE As String = "<IMG src=""denied.gif"" alt=""Execute Denied"" width=""8"" height=""8"" border=""0"" align=""absmiddle"" />"
     Private Const GRANT_VALUE As String = "E"
@@ -92,8 +92,8 @@ Friend Class PriviligeReport
                 objectName = permission.Grantee
             End If
             ' Reuses the element for a key already seen, so rows keep the order in which each
-            ' key first appears.
-            objectN = _priviliges.SelectSingleNode(OBJECT_XPATH & objectName & "']")
+            ' key first appears. An apostrophe in the key is quoted as a part of its own in concat.
+            objectN = _priviliges.SelectSingleNode(OBJECT_XPATH & objectName.Replace("'", "', ""'"", '") & "', '')]")
             If objectN Is Nothing Then
                 objectE = _priviliges.CreateElement(OBJECT_ELEMENT)
                 objectE.SetAttribute(OBJECT_NAME_ATTRIBUTE, objectName)
@@ -105,8 +105,10 @@ Friend Class PriviligeReport
             Select Case permission.PermissionState
                 Case PermissionState.Deny
                     permissionValue = DENIED_VALUE
-                Case PermissionState.Grant
+                Case PermissionState.Grant, PermissionState.GrantWithGrant
                     permissionValue = GRANT_VALUE
+                Case Else
+                    permissionValue = NONE_VALUE
             End Select
             ' One permission entry can cover several kinds at once. A later entry for the same
             ' key and kind overwrites the earlier value.
@@ -144,9 +146,9 @@ Friend Class PriviligeReport
         _html.Append("<TABLE border=""0"" cellspacing=""0"" cellpadding=""0"" summary=""Permissions"">")
         _html.Append(START_HEADER_HTML)
         If _reportType = PriviligeReportType.ObjectView Then
-            _html.Append("Object</TH>")
-        Else
             _html.Append("User/Role</TH>")
+        Else
+            _html.Append("Object</TH>")
         End If
 
         ' This column order must match the cell order in GenerateBlockRow. The last header

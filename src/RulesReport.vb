@@ -30,8 +30,8 @@ Friend Class RulesReport
     End Sub
 
     Protected Overrides Sub CreatePropertiesBlock()
-        _pageHtml.Append("<P class=""heading"">Role Properties</P>")
-        _pageHtml.Append("<TABLE border=""0"" cellspacing=""0"" cellpadding=""0"" summary=""Role Properties"">")
+        _pageHtml.Append("<P class=""heading"">Rule Properties</P>")
+        _pageHtml.Append("<TABLE border=""0"" cellspacing=""0"" cellpadding=""0"" summary=""Rule Properties"">")
 
         _pageHtml.Append(START_HEADER_HTML)
         _pageHtml.Append("Name")

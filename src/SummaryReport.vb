@@ -951,10 +951,10 @@ Friend Class SummaryReport
             End If
             _pageHtml.Append(START_COLUMN_HTML)
             ' Rule and default are each written as schema, a dot and name, for example
-            ' dbo.MyRule.
-            _pageHtml.Append(smoDatatype.RuleSchema & "." & smoDatatype.Rule)
+            ' dbo.MyRule, and left blank when none is bound.
+            If smoDatatype.Rule <> "" Then _pageHtml.Append(smoDatatype.RuleSchema & "." & smoDatatype.Rule)
             _pageHtml.Append(START_COLUMN_HTML)
-            _pageHtml.Append(smoDatatype.DefaultSchema & "." & smoDatatype.Default)
+            If smoDatatype.Default <> "" Then _pageHtml.Append(smoDatatype.DefaultSchema & "." & smoDatatype.Default)
             _pageHtml.Append(END_ROW_HTML)
         End Sub
 #End Region

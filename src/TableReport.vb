@@ -227,6 +227,7 @@ Class TableReport
             _pageHtml.Append(smoColumn.Default)
         Catch exception As PropertyCannotBeRetrievedException
             Dim smoDefault As DefaultConstraint = smoColumn.DefaultConstraint
+            If smoDefault IsNot Nothing Then _pageHtml.Append(smoDefault.Text)
         End Try
 
         ' RowGUID
@@ -388,7 +389,7 @@ Class TableReport
         _pageHtml.Append(START_ROW_HTML)
         _pageHtml.Append(smoCheck.Name)
         _pageHtml.Append(START_COLUMN_HTML)
-        _pageHtml.Append(smoCheck.Text)
+        _pageHtml.Append(System.Web.HttpUtility.HtmlEncode(smoCheck.Text))
         _pageHtml.Append(END_ROW_HTML)
     End Sub
     '********************************************************************************

@@ -115,6 +115,7 @@ Class ViewReport
             _pageHtml.Append(smoColumn.Default)
         Catch ex As PropertyCannotBeRetrievedException
             Dim constraint As DefaultConstraint = smoColumn.DefaultConstraint
+            If constraint IsNot Nothing Then _pageHtml.Append(constraint.Text)
         End Try
 
         _pageHtml.Append("</TD><TD class=""centered"">")

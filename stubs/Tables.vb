@@ -293,6 +293,12 @@ Namespace Microsoft.SqlServer.Management.Smo
         Friend Sub New(ByVal node As XmlElement, ByVal column As Column)
             MyBase.New(node, column)
         End Sub
+
+        Public ReadOnly Property Text() As String
+            Get
+                Return Attr("text")
+            End Get
+        End Property
     End Class
 
     Public Class Check
@@ -334,6 +340,13 @@ Namespace Microsoft.SqlServer.Management.Smo
             End Get
         End Property
 
+        ''' <summary>A key's index always; any other index when the file marks it unique.</summary>
+        Public ReadOnly Property IsUnique() As Boolean
+            Get
+                Return IndexKeyType <> IndexKeyType.None OrElse Flag("unique")
+            End Get
+        End Property
+
         ''' <summary>A key as ALTER TABLE ... ADD CONSTRAINT, any other index as CREATE INDEX.</summary>
         Friend Function ScriptOn(ByVal tableName As String) As String
             Dim keyColumns As New List(Of String)
@@ -347,7 +360,7 @@ Namespace Microsoft.SqlServer.Management.Smo
                 Case IndexKeyType.DriUniqueKey
                     Return "ALTER TABLE " & tableName & " ADD CONSTRAINT [" & Name & "] UNIQUE " & layout
                 Case Else
-                    Return "CREATE " & layout.Replace(" (", " INDEX [" & Name & "] ON " & tableName & " (")
+                    Return "CREATE " & If(IsUnique, "UNIQUE ", "") & layout.Replace(" (", " INDEX [" & Name & "] ON " & tableName & " (")
             End Select
         End Function
     End Class

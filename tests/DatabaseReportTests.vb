@@ -86,11 +86,30 @@ Public Class DatabaseReportTests
     <Fact()> _
     Public Sub PermissionTablesMarkGrantsAndDenials()
         Dim orders As String = _docs.Page("dbo.Orders.html")
+        Assert.Contains("<TR><TH scope=""col"">User/Role</TH>", orders)
         Assert.Contains("<TR><TD>SalesRole" & GRANTED & GRANTED & NO_MARK & NO_MARK & NO_MARK & NO_MARK & "</TD></TR>", orders)
         Assert.Contains("<TR><TD>webuser" & NO_MARK & NO_MARK & NO_MARK & DENIED & NO_MARK & NO_MARK & "</TD></TR>", orders)
+        ' A grant with grant option that follows a denial is still a grant.
+        Assert.Contains("<TR><TD>reporter" & GRANTED & NO_MARK & NO_MARK & NO_MARK & NO_MARK & NO_MARK & "</TD></TR>", orders)
+        Assert.Contains("<TR><TH scope=""col"">Object</TH>", _docs.Page("webuser.html"))
         Assert.Contains("<TR><TD>dbo.Orders" & NO_MARK & NO_MARK & NO_MARK & DENIED & NO_MARK & NO_MARK & "</TD></TR>", _docs.Page("webuser.html"))
         Assert.Contains("<TR><TD>dbo.uspCustomerOrders" & NO_MARK & NO_MARK & NO_MARK & NO_MARK & GRANTED & NO_MARK & "</TD></TR>", _docs.Page("SalesRole.html"))
         Assert.Contains("<P>No direct permissions defined</P>", _docs.Page("dbo.Audit+Log.html"))
+    End Sub
+
+    <Fact()> _
+    Public Sub IndexTableMarksEveryIndexThatEnforcesUniqueness()
+        Dim uniqueMark As String = CELL & "<IMG src=""check-a.gif"" alt=""Unique Index"""
+        Dim customers As String = _docs.Page("dbo.Customers.html")
+        Assert.Contains("alt=""Primary Key"" width=""8"" height=""9"" border=""0"" align=""absmiddle"" />" & uniqueMark, customers)
+        Assert.Contains("<TR><TD>UQ_Customers_Email" & NO_MARK & uniqueMark, customers)
+        Assert.Contains("<TR><TD>UX_Customers_Name" & NO_MARK & uniqueMark, customers)
+        Assert.Contains("<TR><TD>IX_Orders_Customer" & NO_MARK & NO_MARK, _docs.Page("dbo.Orders.html"))
+    End Sub
+
+    <Fact()> _
+    Public Sub DatabaseInformationGivesSizeInMegabytes()
+        Assert.Contains("<TR><TD>Size MB</TD><TD>", _docs.Page("dbi.html"))
     End Sub
 
     <Fact()> _
