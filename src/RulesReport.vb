@@ -60,7 +60,7 @@ Friend Class RulesReport
         _pageHtml.Append(START_ROW_HTML)
         _pageHtml.Append("Expression")
         _pageHtml.Append(START_COLUMN_HTML)
-        _pageHtml.Append(_rule.TextBody)
+        _pageHtml.Append(System.Web.HttpUtility.HtmlEncode(_rule.TextBody))
         _pageHtml.Append(END_ROW_HTML)
 
         _pageHtml.Append(END_TABLE_HTML)

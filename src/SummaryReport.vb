@@ -1128,7 +1128,7 @@ Friend Class SummaryReport
             _pageHtml.Append(START_COLUMN_HTML)
             _pageHtml.Append(smoRule.Schema)
             _pageHtml.Append(START_COLUMN_HTML)
-            _pageHtml.Append(smoRule.TextBody)
+            _pageHtml.Append(System.Web.HttpUtility.HtmlEncode(smoRule.TextBody))
             _pageHtml.Append(END_ROW_HTML)
         End Sub
 #End Region
