@@ -83,7 +83,7 @@ Friend Class DatabaseReport
     ''' Copies the embedded style sheet to style.css line by line, overwriting any existing
     ''' file. If the resource is missing, nothing is written.
     ''' </summary>
-    Private Sub CreateCCSFile()
+    Private Sub CreateCssFile()
         Dim strFilename As String
         Dim strResourceName As String
         Dim objStream As Stream
@@ -281,7 +281,7 @@ Friend Class DatabaseReport
                 objReport.Generate()
 
                 strObjectName = objProcedure.Schema & "." & objProcedure.Name
-                _menu.StoredPrcoedures.Add(strObjectName)
+                _menu.StoredProcedures.Add(strObjectName)
 
                 RaiseEvent ObjectReportGenerated(strObjectName)
             End If
@@ -342,7 +342,7 @@ Friend Class DatabaseReport
         _menu = New ReportMenu(_saveLocation)
 
         CreateImages()
-        CreateCCSFile()
+        CreateCssFile()
         GenerateFrameSetFile()
         CreateTableReports()
         CreateViewReports()

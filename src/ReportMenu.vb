@@ -58,7 +58,7 @@ Friend Class ReportMenu
     ''' Filled by callers like the other lists. It is sorted in place when the stored procedure
     ''' group is written.
     ''' </summary>
-    Friend ReadOnly Property StoredPrcoedures() As List(Of String)
+    Friend ReadOnly Property StoredProcedures() As List(Of String)
         Get
             Return _storedProcedures
         End Get
@@ -333,9 +333,9 @@ Friend Class ReportMenu
 
     Private Sub GenerateStoredProcedureHtml()
         ' Sort the stored procedures before generating the blocks
-        StoredPrcoedures.Sort()
+        StoredProcedures.Sort()
 
-        For Each storedProcedure As String In StoredPrcoedures
+        For Each storedProcedure As String In StoredProcedures
             GenerateBlockHtml(storedProcedure)
         Next
     End Sub ' GenerateStoredProcedureHtml

@@ -31,7 +31,7 @@ Friend Class SummaryReport
 #End Region
 
 #Region "Private SummaryReport methods"
-    Private Sub InitialseObjectSummaryReports(ByVal saveLocation As String)
+    Private Sub InitialiseObjectSummaryReports(ByVal saveLocation As String)
         _tableSummaryReport = New TableSummaryReport(_database.Tables, saveLocation)
         _viewSummaryReport = New ViewSummaryReport(_database.Views, saveLocation)
         ' The trigger report receives only the database name. Its triggers arrive later, when
@@ -49,7 +49,7 @@ Friend Class SummaryReport
 
 #Region "Constructor - SummaryReport.vb"
     ''' <summary>
-    ''' _database is set before InitialseObjectSummaryReports because that method reads its
+    ''' _database is set before InitialiseObjectSummaryReports because that method reads its
     ''' collections. _objectName is assigned after MyBase.New, so the base constructor runs
     ''' before it is set.
     ''' </summary>
@@ -61,7 +61,7 @@ Friend Class SummaryReport
         _database = smoDatabase
         _objectName = FILENAME
 
-        InitialseObjectSummaryReports(saveLocation)
+        InitialiseObjectSummaryReports(saveLocation)
     End Sub
 #End Region
 
@@ -666,7 +666,7 @@ Friend Class SummaryReport
         Inherits BaseReport
 
 #Region "Variable declarations and Constants - SummaryReport.StoredProcedureSummaryReport"
-        Private _storedPrcoedures As StoredProcedureCollection
+        Private _storedProcedures As StoredProcedureCollection
 
         Private Const FILENAME As String = "storedprocs"
 #End Region
@@ -677,7 +677,7 @@ Friend Class SummaryReport
             ByVal saveLocation As String)
 
             MyBase.New(saveLocation)
-            _storedPrcoedures = smoStoredProcedures
+            _storedProcedures = smoStoredProcedures
             _objectName = FILENAME
         End Sub
 #End Region
@@ -685,7 +685,7 @@ Friend Class SummaryReport
 #Region "Protected methods - SummaryReport.StoredProcedureSummaryReport"
         Protected Overrides Sub CreateHeader()
             _pageHtml.Append("<DIV class=""header"">")
-            _pageHtml.Append(CType(_storedPrcoedures.Parent, Database).Name)
+            _pageHtml.Append(CType(_storedProcedures.Parent, Database).Name)
 
             _pageHtml.Append(" Stored Procedure Information</DIV><BR/><DIV class=""main"">")
         End Sub
@@ -747,7 +747,7 @@ Friend Class SummaryReport
 
             ' Only non-system procedures are listed and counted, matching
             ' GetStoredProcedureCount on the overview page.
-            For Each smoStoredProcedure As StoredProcedure In _storedPrcoedures
+            For Each smoStoredProcedure As StoredProcedure In _storedProcedures
                 If smoStoredProcedure.IsSystemObject = False Then
                     GenerateProcedureListHtml(smoStoredProcedure)
                     intStoredProcedureCount = intStoredProcedureCount + 1
