@@ -344,8 +344,8 @@ Friend Class ReportMenu
         ' Sort the functions before generating the blocks
         Functions.Sort()
 
-        For Each defaultFunction As String In Functions
-            GenerateBlockHtml(defaultFunction)
+        For Each userDefinedFunction As String In Functions
+            GenerateBlockHtml(userDefinedFunction)
         Next
     End Sub ' GenerateFunctionHtml
 

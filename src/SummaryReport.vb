@@ -588,7 +588,7 @@ Friend Class SummaryReport
         ''' Writes one row of the trigger page. The link uses the trigger name only, with no
         ''' schema part, URL-encoded, so a trigger named trgAudit links to trgAudit.html.
         ''' </summary>
-        Private Sub GenerateViewListHtml(ByVal smoTrigger As Trigger)
+        Private Sub GenerateTriggerListHtml(ByVal smoTrigger As Trigger)
             _pageHtml.Append(START_ROW_HTML)
             _pageHtml.Append("<A href=""")
             _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoTrigger.Name))
@@ -633,7 +633,7 @@ Friend Class SummaryReport
             _pageHtml.Append(END_HEADER_HTML)
 
             For Each smoTrigger As Trigger In _triggers
-                GenerateViewListHtml(smoTrigger)
+                GenerateTriggerListHtml(smoTrigger)
             Next
 
             _pageHtml.Append(END_TABLE_HTML)
@@ -863,21 +863,21 @@ Friend Class SummaryReport
             _pageHtml.Append("Creation Date")
             _pageHtml.Append(END_HEADER_HTML)
 
-            Dim intStoredProcedureCount = 0
+            Dim intFunctionCount = 0
 
             ' Only non-system functions are listed and counted, matching GetFunctionCount on
             ' the overview page.
             For Each smoFunction As UserDefinedFunction In _functions
                 If smoFunction.IsSystemObject = False Then
                     GenerateFunctionListHtml(smoFunction)
-                    intStoredProcedureCount = intStoredProcedureCount + 1
+                    intFunctionCount = intFunctionCount + 1
                 End If
 
             Next
 
             _pageHtml.Append(END_TABLE_HTML)
             _pageHtml.Append("<P>Total: ")
-            _pageHtml.Append(intStoredProcedureCount)
+            _pageHtml.Append(intFunctionCount)
             _pageHtml.Append(" user defined function(s)</P>")
         End Sub
 #End Region
