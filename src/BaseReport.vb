@@ -133,9 +133,7 @@ Friend MustInherit Class BaseReport
         smoScripter.Options.ScriptDrops = False
         smoScripter.Options.WithDependencies = False
         smoScripter.Options.Indexes = True
-        ' Resized to a single element holding the one URN to script.
-        Dim smoUrns(1) As Smo.Urn
-        ReDim smoUrns(0)
+        Dim smoUrns(0) As Smo.Urn
         smoUrns(0) = smoUrn
         Dim sqlCode As Specialized.StringCollection = smoScripter.Script(smoUrns)
         _pageHtml.Append("<P class=""heading"">SQL</P><BLOCKQUOTE><PRE>")
