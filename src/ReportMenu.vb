@@ -281,16 +281,17 @@ Friend Class ReportMenu
     ''' <summary>
     ''' Writes one leaf entry. The entry opens the object's page in the frame named "body".
     ''' </summary>
-    Private Sub GenerateBlockHtml(ByVal objectName As String)
+    Private Sub GenerateBlockHtml(ByVal objectName As String, Optional ByVal pageName As String = Nothing)
         ' Three spacers indent the leaf past a group header, which has one spacer plus its
         ' plus and book images.
         _pageHtml.Append(vbTab & vbTab & "<IMG src=""blank.gif"" alt=""Spacer"" border=""0"" align=""absmiddle"" />")
         _pageHtml.Append(vbTab & vbTab & "<IMG src=""blank.gif"" alt=""Spacer"" border=""0"" align=""absmiddle"" />")
         _pageHtml.Append(vbTab & vbTab & "<IMG src=""blank.gif"" alt=""Spacer"" border=""0"" align=""absmiddle"" />")
-        ' The link is the URL-encoded name plus FILE_EXTENSION. It must match the name under
-        ' which that object's own report page is saved.
+        ' The link is the name of the object's page, pageName where its report gives the page
+        ' another name than objectName, URL-encoded twice, plus FILE_EXTENSION: Generate saves
+        ' the page under the URL-encoded name, and a browser decodes the link once to find it.
         _pageHtml.Append(vbTab & vbTab & "<A href=""")
-        _pageHtml.Append(HttpUtility.UrlEncode(objectName))
+        _pageHtml.Append(HttpUtility.UrlEncode(HttpUtility.UrlEncode(If(pageName, objectName))))
         _pageHtml.Append(FILE_EXTENSION)
         _pageHtml.Append(""" target=""body""><IMG src=""document.gif"" alt=""Document"" border=""0"" align=""absmiddle"" />")
         ' The visible link text is the name as given.
@@ -381,7 +382,8 @@ Friend Class ReportMenu
         Users.Sort()
 
         For Each user As String In Users
-            GenerateBlockHtml(user)
+            ' UserReport names its page with the URL-encoded user name.
+            GenerateBlockHtml(user, HttpUtility.UrlEncode(user))
         Next
     End Sub ' GenerateUserHtml
 

@@ -312,16 +312,17 @@ Friend Class SummaryReport
 #Region "Private methods - SummaryReport.TableSummaryReport"
         ''' <summary>
         ''' Writes one row, and the cells must line up one-for-one with the seven headers in
-        ''' CreatePropertiesBlock. The link is the URL-encoded schema, a dot and the URL-encoded name.
-        ''' Schema dbo and table Orders give dbo.Orders.html, and a schema "my schema" is
-        ''' written as my+schema.
+        ''' CreatePropertiesBlock. The link is the schema, a dot and the name, each URL-encoded
+        ''' twice: Generate saves the page under the URL-encoded name, and a browser decodes the
+        ''' link once before it looks for the file. Schema dbo and table Orders give
+        ''' dbo.Orders.html, and a schema "my schema" is written as my%2bschema.
         ''' </summary>
         Private Sub GenerateTableListHtml(ByVal smoTable As Table)
             _pageHtml.Append(START_ROW_HTML)
             _pageHtml.Append("<A href=""")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoTable.Schema))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoTable.Schema)))
             _pageHtml.Append(".")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoTable.Name))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoTable.Name)))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoTable.Name)
             _pageHtml.Append("</A>")
@@ -441,9 +442,9 @@ Friend Class SummaryReport
         Private Sub GenerateViewListHtml(ByVal smoView As View)
             _pageHtml.Append(START_ROW_HTML)
             _pageHtml.Append("<A href=""")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoView.Schema))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoView.Schema)))
             _pageHtml.Append(".")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoView.Name))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoView.Name)))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoView.Name)
             _pageHtml.Append("</A>")
@@ -586,12 +587,12 @@ Friend Class SummaryReport
 #Region "Private methods - SummaryReport.TriggerSummaryReport"
         ''' <summary>
         ''' Writes one row of the trigger page. The link uses the trigger name only, with no
-        ''' schema part, URL-encoded, so a trigger named trgAudit links to trgAudit.html.
+        ''' schema part, URL-encoded twice, so a trigger named trgAudit links to trgAudit.html.
         ''' </summary>
         Private Sub GenerateTriggerListHtml(ByVal smoTrigger As Trigger)
             _pageHtml.Append(START_ROW_HTML)
             _pageHtml.Append("<A href=""")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoTrigger.Name))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoTrigger.Name)))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoTrigger.Name)
             _pageHtml.Append("</A>")
@@ -696,9 +697,9 @@ Friend Class SummaryReport
 
             _pageHtml.Append(START_ROW_HTML)
             _pageHtml.Append("<A href=""")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoProcedure.Schema))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoProcedure.Schema)))
             _pageHtml.Append(".")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoProcedure.Name))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoProcedure.Name)))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoProcedure.Name)
             _pageHtml.Append("</A>")
@@ -807,9 +808,9 @@ Friend Class SummaryReport
 
             _pageHtml.Append(START_ROW_HTML)
             _pageHtml.Append("<A href=""")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoFunction.Schema))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoFunction.Schema)))
             _pageHtml.Append(".")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoFunction.Name))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoFunction.Name)))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoFunction.Name)
             _pageHtml.Append("</A>")
@@ -931,9 +932,9 @@ Friend Class SummaryReport
 
             _pageHtml.Append(START_ROW_HTML)
             _pageHtml.Append("<A href=""")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoDatatype.Schema))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoDatatype.Schema)))
             _pageHtml.Append(".")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoDatatype.Name))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoDatatype.Name)))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoDatatype.Name)
             _pageHtml.Append("</A>")
@@ -1036,9 +1037,9 @@ Friend Class SummaryReport
 
             _pageHtml.Append(START_ROW_HTML)
             _pageHtml.Append("<A href=""")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoDefault.Schema))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoDefault.Schema)))
             _pageHtml.Append(".")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoDefault.Name))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoDefault.Name)))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoDefault.Name)
             _pageHtml.Append("</A>")
@@ -1119,9 +1120,9 @@ Friend Class SummaryReport
 
             _pageHtml.Append(START_ROW_HTML)
             _pageHtml.Append("<A href=""")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoRule.Schema))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoRule.Schema)))
             _pageHtml.Append(".")
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoRule.Name))
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoRule.Name)))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoRule.Name)
             _pageHtml.Append("</A>")
@@ -1202,9 +1203,10 @@ Friend Class SummaryReport
 
             _pageHtml.Append(START_ROW_HTML)
             _pageHtml.Append("<A href=""")
-            ' User links use the URL-encoded user name only, with no schema part. A name
-            ' containing a backslash is written with %5c in the href.
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoUser.Name))
+            ' User links use the user name only, with no schema part. UserReport URL-encodes the
+            ' name and Generate encodes the file name again, so the link encodes it three times:
+            ' a name containing a backslash is written with %25255c in the href.
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoUser.Name))))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoUser.Name)
             _pageHtml.Append("</A>")
@@ -1299,8 +1301,8 @@ Friend Class SummaryReport
 
             _pageHtml.Append(START_ROW_HTML)
             _pageHtml.Append("<A href=""")
-            ' Role links use the URL-encoded role name only, with no schema part.
-            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(smoRole.Name))
+            ' Role links use the role name only, with no schema part, URL-encoded twice.
+            _pageHtml.Append(System.Web.HttpUtility.UrlEncode(System.Web.HttpUtility.UrlEncode(smoRole.Name)))
             _pageHtml.Append(".html"">")
             _pageHtml.Append(smoRole.Name)
             _pageHtml.Append("</A>")

@@ -58,7 +58,9 @@ Public Class DatabaseReportTests
             Assert.Contains("<PRE>" & objectPage.Value, html)
         Next
         ' Each object but the triggers reports its progress once, in the order Generate documents them.
-        Assert.Equal(New List(Of String)(scripts.Keys).FindAll(Function(name) Not name.StartsWith("trg")), _docs.Progress)
+        Dim expected As List(Of String) = New List(Of String)(scripts.Keys).FindAll(Function(name) Not name.StartsWith("trg"))
+        expected.Insert(expected.IndexOf("reporter") + 1, "LIBRARY\ann")
+        Assert.Equal(expected, _docs.Progress)
     End Sub
 
     <Fact()> _
@@ -140,9 +142,10 @@ Public Class DatabaseReportTests
         For Each fileName As String In New String() {"style.css", "tables.gif", "column.gif", "index.gif", "identity.gif", "check-a.gif", "sproc.jpg", "key.gif", "constraint.jpg", "user.jpg", "plus.gif", "minus.gif", "openbook.gif", "closedbook.gif", "document.gif", "blank.gif", "denied.gif", "role.gif", "view.gif", "udf.gif", "udt.gif"}
             Assert.True(New FileInfo(Path.Combine(_docs.Folder, fileName)).Length > 0, fileName)
         Next
-        For Each listPage As String In New String() {"doi.html", "tables.html", "views.html", "triggers.html", "storedprocs.html", "udf.html", "datatypes.html", "defaults.html", "rules.html", "users.html", "roles.html"}
+        ' Each href is read as a browser reads it, its %XX decoded, before the file is looked up.
+        For Each listPage As String In New String() {"menu.html", "doi.html", "tables.html", "views.html", "triggers.html", "storedprocs.html", "udf.html", "datatypes.html", "defaults.html", "rules.html", "users.html", "roles.html"}
             For Each link As Match In Regex.Matches(_docs.Page(listPage), "href=""([^"":]+)""")
-                Assert.True(File.Exists(Path.Combine(_docs.Folder, link.Groups(1).Value)), listPage & ": " & link.Groups(1).Value)
+                Assert.True(File.Exists(Path.Combine(_docs.Folder, Uri.UnescapeDataString(link.Groups(1).Value))), listPage & ": " & link.Groups(1).Value)
             Next
         Next
     End Sub
